@@ -75,7 +75,7 @@ Public Class classAdvancedOptions
 
     Public Shared Function LoadDB(strInFilename As String) As Boolean
         ' This is a relative path, so it resolves against the current working directory.
-        Dim strTmpFString As String = "data\tmp" & DateTime.Now.ToString("MMddyyHHmmss") & ".sdf"
+        Dim strTmpFString As String = "data/tmp" & DateTime.Now.ToString("MMddyyHHmmss") & ".sdf"
         Dim strNewFilename As String = ""
         Try
             ' The year check runs on the source before anything is copied, so a rejected file
@@ -95,8 +95,8 @@ Public Class classAdvancedOptions
             File.Copy(strInFilename, strTmpFString)
 
             'Check for submission conflicts
-            strNewFilename = "data\" & BuildDESFileName(strTmpFString)
-            ' BuildDESFileName returns "ERROR" on failure, so the data\ prefixed name still
+            strNewFilename = "data/" & BuildDESFileName(strTmpFString)
+            ' BuildDESFileName returns "ERROR" on failure, so the data/ prefixed name still
             ' contains it.
             If strNewFilename.Contains("ERROR") Then
                 MessageBox.Show("An error ocurred while processing the database file." & Environment.NewLine &

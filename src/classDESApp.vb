@@ -37,7 +37,7 @@ Public Class classDESApp
 
 
     ''' <summary>
-    ''' Returns submission names (file names without ".sdf") from the "Data" folder under the
+    ''' Returns submission names (file names without ".sdf") from the "data" folder under the
     ''' working directory. If listing fails, it logs and returns an empty list.
     ''' </summary>
     Public Shared Function GetSubmissionList() As List(Of String)
@@ -46,7 +46,7 @@ Public Class classDESApp
         Dim submission As String
         Dim FullPath As String
         Try
-            fileEntries = Directory.GetFiles("Data", "*.sdf")
+            fileEntries = Directory.GetFiles("data", "*.sdf")
             For Each FullPath In fileEntries
                 submission = Path.GetFileNameWithoutExtension(FullPath)
                 lstSubmission.Add(Path.GetFileNameWithoutExtension(FullPath))

@@ -40,11 +40,11 @@ Public Shared Function errorsExist(sFileName As String, sTableName As String) As
 End Function
 
 ''' <summary>
-''' True only when the path has a backslash and its parent folder exists; a bare file name gives
+''' True only when the path has a directory separator and its parent folder exists; a bare file name gives
 ''' False.
 ''' </summary>
 Public Shared Function dirExists(ByVal sFilePath As String) As Boolean
-    If sFilePath.Contains("\") Then
+    If sFilePath.Contains(IO.Path.DirectorySeparatorChar) Then
         Dim FileInf As New FileInfo(sFilePath)
         Dim DirInf As New DirectoryInfo(FileInf.Directory.ToString)
         Return DirInf.Exists

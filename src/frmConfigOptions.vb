@@ -108,10 +108,10 @@ Public Class frmConfigOptions
         ' Only Cancel leaves the text and the change flag untouched. Any other result is taken as
         ' a choice.
         If pthAns <> Windows.Forms.DialogResult.Cancel Then
-            ' Adds a trailing backslash only when the path lacks one, so "C:\Data" becomes
+            ' Adds a trailing separator only when the path lacks one, so "C:\Data" becomes
             ' "C:\Data\" while "C:\" is kept as is.
-            If fbd.SelectedPath.LastIndexOf("\") < fbd.SelectedPath.Length - 1 Then
-                Me.txtImExDir.Text = fbd.SelectedPath & "\"
+            If fbd.SelectedPath.LastIndexOf(IO.Path.DirectorySeparatorChar) < fbd.SelectedPath.Length - 1 Then
+                Me.txtImExDir.Text = fbd.SelectedPath & IO.Path.DirectorySeparatorChar
             Else
                 Me.txtImExDir.Text = fbd.SelectedPath
             End If
@@ -128,7 +128,7 @@ Public Class frmConfigOptions
         ' An empty folder starts the dialog at the same default Load shows: the current directory
         ' plus "Autoback\".
         If Me.txtAutoBackDir.Text = "" Then
-            fbd.SelectedPath = System.Environment.CurrentDirectory & "\Autoback\"
+            fbd.SelectedPath = IO.Path.Combine(System.Environment.CurrentDirectory, "Autoback") & IO.Path.DirectorySeparatorChar
         Else
             fbd.SelectedPath = Me.txtAutoBackDir.Text
         End If
@@ -136,8 +136,8 @@ Public Class frmConfigOptions
         pthAns = Nothing
         pthAns = fbd.ShowDialog
         If pthAns <> Windows.Forms.DialogResult.Cancel Then
-            If fbd.SelectedPath.LastIndexOf("\") < fbd.SelectedPath.Length - 1 Then
-                Me.txtAutoBackDir.Text = fbd.SelectedPath & "\"
+            If fbd.SelectedPath.LastIndexOf(IO.Path.DirectorySeparatorChar) < fbd.SelectedPath.Length - 1 Then
+                Me.txtAutoBackDir.Text = fbd.SelectedPath & IO.Path.DirectorySeparatorChar
             Else
                 Me.txtAutoBackDir.Text = fbd.SelectedPath
             End If
@@ -170,10 +170,10 @@ Public Class frmConfigOptions
             msgAns = MessageBox.Show("You have changed the " & sv & " system directories.  This may cause the" & System.Environment.NewLine & "system to operate incorrectly or you may not be able to access your" & System.Environment.NewLine & "existing " & sv & " data.  Are you sure you want to make these changes?", "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
             If msgAns = Windows.Forms.DialogResult.Yes Then
                 If ImExDirChanged Then
-                    ' A typed path may lack the trailing backslash that browsing adds, so it is
+                    ' A typed path may lack the trailing separator that browsing adds, so it is
                     ' added here before the user confirms.
-                    If Me.txtImExDir.Text.LastIndexOf("\") < Me.txtImExDir.TextLength - 1 Then
-                        Me.txtImExDir.Text = Me.txtImExDir.Text & "\"
+                    If Me.txtImExDir.Text.LastIndexOf(IO.Path.DirectorySeparatorChar) < Me.txtImExDir.TextLength - 1 Then
+                        Me.txtImExDir.Text = Me.txtImExDir.Text & IO.Path.DirectorySeparatorChar
                     End If
                     Dim imExAns As DialogResult
                     imExAns = System.Windows.Forms.MessageBox.Show("Default Import/Export Directory of '" & Me.txtImExDir.Text & "'", "W A R N I N G", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
@@ -196,8 +196,8 @@ Public Class frmConfigOptions
                     End If
                 End If
                 If ABDirChanged Then
-                    If Me.txtAutoBackDir.Text.LastIndexOf("\") < Me.txtAutoBackDir.TextLength - 1 Then
-                        Me.txtAutoBackDir.Text = Me.txtAutoBackDir.Text & "\"
+                    If Me.txtAutoBackDir.Text.LastIndexOf(IO.Path.DirectorySeparatorChar) < Me.txtAutoBackDir.TextLength - 1 Then
+                        Me.txtAutoBackDir.Text = Me.txtAutoBackDir.Text & IO.Path.DirectorySeparatorChar
                     End If
                     Ans = MessageBox.Show("Default Auto-backup Directory of '" & Me.txtAutoBackDir.Text & "'", "W A R N I N G", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                     If Ans = Windows.Forms.DialogResult.OK Then
@@ -420,7 +420,7 @@ Public Class frmConfigOptions
         ' The default shown here does not set ABDirChanged. Saving without browsing therefore
         ' stores this path with no directory warning.
         If My.Settings.AutoBackDir = "" Then
-            Me.txtAutoBackDir.Text = System.Environment.CurrentDirectory & "\Autoback\"
+            Me.txtAutoBackDir.Text = IO.Path.Combine(System.Environment.CurrentDirectory, "Autoback") & IO.Path.DirectorySeparatorChar
         Else
             Me.txtAutoBackDir.Text = My.Settings.AutoBackDir
         End If

@@ -35,7 +35,7 @@ Public Class frmEditError
             rptOnlineError.txtLoanNumber.Visible = False
             rptOnlineError.txtAgency.Text = TS.agencyCode
             rptOnlineError.txtName.Text = TS.institutionName
-            rptOnlineError.txtRID.Text = TS.year
+            rptOnlineError.txtRID.Text = TS.RID
             rptOnlineError.txtYear.Text = TS.year
         ElseIf Not (Loan Is Nothing) Then
             rptOnlineError.lblRecordHeader.Text = "Loan/Application Register Online Error Report"

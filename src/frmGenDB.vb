@@ -43,7 +43,7 @@ Public Class frmGenDB
         ' The source path is relative to the working directory; for "alpha" with folder C:\out
         ' this gives "data/alpha.sdf" and "C:\out\alpha.sdf".
         sSourceSubmission = "data/" & cboSubmissions.SelectedItem.ToString & ".sdf"
-        sTargetSubmission = sLocation & "\" & cboSubmissions.SelectedItem.ToString & ".sdf"
+        sTargetSubmission = sLocation & IO.Path.DirectorySeparatorChar & cboSubmissions.SelectedItem.ToString & ".sdf"
 
         res = classAdvancedOptions.GenerateDB(sSourceSubmission, sTargetSubmission)
 

@@ -25,7 +25,7 @@ Public Class frmSubmissionManager
                 Try
                     ' File.Delete does not throw for a missing file, so the item is still removed
                     ' then. On any other failure the item stays listed.
-                    System.IO.File.Delete("data\" + lbSubmissions.SelectedItem + ".sdf")
+                    System.IO.File.Delete("data/" + lbSubmissions.SelectedItem + ".sdf")
                     lbSubmissions.Items.Remove(lbSubmissions.SelectedItem)
                 Catch ex As Exception
                     MessageBox.Show("Submission " + lbSubmissions.SelectedItem + " could not be deleted because it is being used by another process" & System.Environment.NewLine & "or is open by another user.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Error)

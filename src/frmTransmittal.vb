@@ -3,7 +3,7 @@ Public Class frmTransmittal
     Protected dlResult As DialogResult
     Protected TS As classTransmittal
     Protected tempTS As classTransmittal
-    Protected edits As frmEditError
+    Protected edits As New frmEditError
     ''' <summary>
     ''' Set to True on the early-exit paths of Save_Click, such as a failed check, edit errors, a
     ''' cancelled confirmation or no change.
@@ -277,10 +277,10 @@ Public Class frmTransmittal
                 dlResult = MessageBox.Show("Exiting now will cancel the submission add.  Are you sure that is what" _
                                            & System.Environment.NewLine & "you want to do?", "W A R N I N G", MessageBoxButtons.YesNo)
                 If dlResult = DialogResult.Yes Then
-                    ' The data\RID-agency-year.sdf file is deleted only when TS has moved past the
+                    ' The data/RID-agency-year.sdf file is deleted only when TS has moved past the
                     ' Add status.
                     If TS.status <> classTransmittal.TSStatus.Add Then
-                        System.IO.File.Delete("data\" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf")
+                        System.IO.File.Delete("data/" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf")
                     End If
                     Me.Close()
                 End If
