@@ -16,6 +16,8 @@ Public Class frmAutobackWorking
             hope = MsgBox("Auto backup is ready to backup the current submission." + Environment.NewLine + _
                               "Click OK to perform the backup.  Click Cancel to end the backup.", MsgBoxStyle.OkCancel, "W A R N I N G")
             If (hope <> MsgBoxResult.Ok) Then
+                ' Mono still raises Shown after a Close in Load, so Shown checks this result.
+                Me.DialogResult = DialogResult.Cancel
                 Me.Close()
             End If
 
@@ -27,7 +29,7 @@ Public Class frmAutobackWorking
     ''' Starts the backup only once the form is visible, so the banner paints first.
     ''' </summary>
     Private Sub frmAutobackWorking_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        BackgroundWorker1.RunWorkerAsync()
+        If Me.DialogResult = DialogResult.None Then BackgroundWorker1.RunWorkerAsync()
     End Sub
 
     ''' <summary>
