@@ -80,6 +80,35 @@ Public Class SubmissionTests
         Next
     End Sub
 
+    ''' <summary>A caller's submission whose database refuses every save.</summary>
+    Private Class RefusingSubmission
+        Inherits ExampleSubmission
+        Protected Overrides Function SaveTransmittalToDB() As Boolean
+            Return False
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub TransmittalSheet_Add_UndoClears_AndCancellingRemovesTheFileOfAFailedSave()
+        classDESApp.submission = New RefusingSubmission
+        classDESApp.mode = classDESApp.UserMode.Add
+        Dim sheet As frmTransmittal = OpenSheet(New Form)
+        Find(sheet, "txtRID").Text = "12345"
+        Click(sheet, "tbsiUndo")
+        Assert.Equal("", Find(sheet, "txtRID").Text)
+        Find(sheet, "txtRID").Text = "0000012345"
+        Find(sheet, "ddlAgencyCode").SelectedValue = "2"
+        Find(sheet, "txtYear").Text = "2016"
+        Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK}, "frmEditError")
+        Assert.Contains(Shown, Function(m) m.Contains("cannot be saved due to a database error"))
+        Assert.True(File.Exists("data/0000012345-2-2016.sdf"))
+        Answer(Sub() Click(sheet, "tbsiClose"), {DialogResult.No})
+        Assert.True(sheet.Visible)
+        Answer(Sub() Click(sheet, "tbsiClose"), {DialogResult.Yes, DialogResult.Yes})
+        Assert.False(sheet.Visible)
+        Assert.False(File.Exists("data/0000012345-2-2016.sdf"))
+    End Sub
+
     <Fact>
     Public Sub TransmittalSheet_Update_AYearChangeRenamesTheSubmission_AndSetsLoansIncomplete()
         NewSubmission("0000012345", "2", "2016")
