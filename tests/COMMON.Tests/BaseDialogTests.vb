@@ -29,13 +29,10 @@ Public Class BaseDialogTests
     Public Sub LTBase_HidesTheMainMenu_AsksBeforeTheMainWindowDropsChanges_AndRestoresTheMenu()
         NewSubmission("0000012345", "2", "2016")
         classDESApp.mode = classDESApp.UserMode.Update
-        Dim menu As New MenuStrip
-        Dim main As New Form With {.IsMdiContainer = True, .MainMenuStrip = menu}
-        main.Controls.Add(menu)
-        Dim sheet As New frmTransmittal With {.MdiParent = main}
-        main.Show()
-        sheet.Show()
-        WaitFor(Function() Not menu.Visible)
+        Dim main As New Form
+        Dim sheet As frmTransmittal = OpenSheet(main)
+        Dim menu As MenuStrip = main.MainMenuStrip
+        Assert.False(menu.Visible)
         Assert.False(menu.Enabled)
         Find(sheet, "txtInstName").Text = "Changed Bank"
         Answer(Sub() main.Close(), {DialogResult.No})

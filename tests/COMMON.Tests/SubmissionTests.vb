@@ -44,18 +44,6 @@ Public Class SubmissionTests
         Assert.Equal("", classSubmission.GetInstitutionFromFile("data/none.sdf"))
     End Sub
 
-    Private Shared Function OpenSheet(main As Form) As frmTransmittal
-        Dim menu As New MenuStrip
-        main.IsMdiContainer = True
-        main.MainMenuStrip = menu
-        main.Controls.Add(menu)
-        Dim sheet As New frmTransmittal With {.MdiParent = main}
-        main.Show()
-        sheet.Show()
-        WaitFor(Function() Not menu.Visible)
-        Return sheet
-    End Function
-
     <Fact>
     Public Sub TransmittalSheet_Add_PadsTheRID_AndSaveStoresTheSubmission_ButNotTwice()
         For Each attempt As String In {"first", "second"}

@@ -38,6 +38,19 @@ Public MustInherit Class Workspace
         Return s
     End Function
 
+    ''' <summary>Opens the transmittal sheet in main, as an MDI child of a main window with a menu.</summary>
+    Protected Shared Function OpenSheet(main As Form) As frmTransmittal
+        Dim menu As New MenuStrip
+        main.IsMdiContainer = True
+        main.MainMenuStrip = menu
+        main.Controls.Add(menu)
+        Dim sheet As New frmTransmittal With {.MdiParent = main}
+        main.Show()
+        sheet.Show()
+        WaitFor(Function() Not menu.Visible)
+        Return sheet
+    End Function
+
     ''' <summary>Runs SQL on a submission file, for setting up and reading loan rows.</summary>
     Protected Shared Function Sql(file As String, text As String) As Object
         Dim conn As New SqlCeConnection("Data Source=" & file & ";")
