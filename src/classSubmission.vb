@@ -197,6 +197,9 @@ Public MustInherit Class classSubmission
 
         Try
             File.Copy(curFileName, backFileName)
+            ' File.Copy keeps the source's time, which Mono also reports as CreationTime; the pruning
+            ' below orders backups by CreationTime, so the backup takes the time it was made.
+            File.SetLastWriteTime(backFileName, Now)
             ' Pruning considers only .abk files; manual .mbk backups are never removed here.
             If classDESApp.strBackFreq = "ONCE" Then
                 LeaveOneBackupFilePerDay(selectFile)

@@ -28,7 +28,7 @@ Public Class frmLoadDB
         With BrowseForSDF
             .Title = "Select DES Database or Backup File"
             .AddExtension = False
-            .Filter = "DES Database (*.SDF;*.ABK;*.MBK)|*.SDF;*.ABK;*.MBK|All files (*.*)|*.*"
+            .Filter = "DES Database (*.SDF;*.ABK;*.MBK)|*.SDF;*.ABK;*.MBK;*.sdf;*.abk;*.mbk|All files (*.*)|*.*"
 
             .ValidateNames = True
             .CheckFileExists = True

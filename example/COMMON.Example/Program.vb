@@ -28,8 +28,8 @@ Module Program
                 Return
             Case "frmSubmissionManager"
                 Dim owner As New Form With {.Text = "COMMON Example"}
-                AddHandler owner.Shown, Sub() Console.WriteLine(form.ShowDialog(owner))
-                Application.Run(owner)
+                owner.Show()
+                Console.WriteLine(form.ShowDialog(owner))
                 Return
             Case "frmConfigOptions"
                 form.Text = "HMDA Configuration Options"
@@ -50,7 +50,7 @@ Module Program
                 form.State = parts(1)
                 form.MSA = parts(2)
             Case "frmEditError"
-                form.TS = classDESApp.submission.Transmittal
+                form = New ExampleEditError With {.TS = classDESApp.submission.Transmittal}
             Case "frmReportViewer"
                 form.rpt = New rptOnlineError
         End Select

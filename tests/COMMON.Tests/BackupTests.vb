@@ -42,6 +42,8 @@ Public Class BackupTests
     <Fact>
     Public Sub CreateBackupFile_KeepsOneAutomaticBackupADay_OrTheRetainedNumber_ButEveryManualOne()
         classDESApp.strBackFreq = "ONCE"
+        ' A submission changed yesterday: its backups made today still count as today's.
+        File.SetLastWriteTime("data/" & Name & ".sdf", Now.AddDays(-1))
         Backup(True)
         Backup(False)
         Backup(False)
