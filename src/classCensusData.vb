@@ -18,11 +18,13 @@ Public Class classCensusData
     Public Shared Function TestAccess() As Boolean
         ' The path is relative to the current working directory, and only the first file found in
         ' the "census" folder is opened.
-        Dim dbfilepath As String = System.IO.Directory.GetFiles("census")(0)
+        Dim dbfilepath As String
         Dim test As String = ""
-        Dim cns As SqlCeConnection = New SqlCeConnection("Data Source=" & dbfilepath & "; Max Database Size = 4000;")
+        Dim cns As SqlCeConnection = Nothing
         Dim cd As SqlCeCommand
         Try
+            dbfilepath = System.IO.Directory.GetFiles("census")(0)
+            cns = New SqlCeConnection("Data Source=" & dbfilepath & "; Max Database Size = 4000;")
             cd = cns.CreateCommand()
             ' Success only means the file opened and the query ran; the returned name is not
             ' checked, so an empty State table still passes.
@@ -36,7 +38,7 @@ Public Class classCensusData
             classSubmission.LogError("TestAccess in classCensusData failed - " & ex.Message)
             Return False
         Finally
-            cns.Close()
+            If cns IsNot Nothing Then cns.Close()
         End Try
     End Function
     Public Shared Function GetMSAName(ByVal MSA As String) As String
@@ -230,8 +232,8 @@ Public Class classCensusData
             cns.Close()
         End Try
         ' This runs after Finally, so the connection is already closed. The string result is
-        ' compared with numbers, so a stored "01" still matches Case 1. Codes other than 0 to 4
-        ' and 9 give an empty label.
+        ' compared with each case value as text, so no row (Nothing) matches none of them. Codes
+        ' other than 0 to 4 and 9 give an empty label.
         Select Case censusdata
             Case 0
                 tractname = "Income Not Available"

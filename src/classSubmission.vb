@@ -56,7 +56,7 @@ Public MustInherit Class classSubmission
 
     ''' <summary>
     ''' Refuses if the target exists. Old file is deleted only once the copy exists; on any
-    ''' exception the copy is removed and the old transmittal restored.
+    ''' exception or refused save the copy is removed and the old transmittal restored.
     ''' </summary>
     Private Function RenameSubmission(TS As classTransmittal) As Boolean
         Dim newFileName As String = "data/" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf"
@@ -71,8 +71,9 @@ Public MustInherit Class classSubmission
         Try
             File.Copy(oldFileName, newFileName)
             _Transmittal = TS
-            ' With _Transmittal swapped, Filename now resolves to the new file.
-            SaveTransmittalToDB()
+            ' With _Transmittal swapped, Filename now resolves to the new file. A refused save
+            ' is undone like any other failure.
+            If Not SaveTransmittalToDB() Then Throw New IOException("The transmittal was not saved.")
             If File.Exists(newFileName) Then
                 File.Delete(oldFileName)
             End If
@@ -217,12 +218,11 @@ Public MustInherit Class classSubmission
 
     Public Shared Function RestoreBackupFile(selectFile As String) As Boolean
         Dim fiFile As New FileInfo(selectFile)
-        ' The first 17 characters of the backup name are the submission name. File.Delete does
-        ' nothing when the file is absent.
+        ' The first 17 characters of the backup name are the submission name. The copy replaces
+        ' the submission only once the backup has been opened, so a failed restore keeps it.
         Dim destFileName As String = "data/" & fiFile.Name.Substring(0, 17) & ".sdf"
         Try
-            File.Delete(destFileName)
-            File.Copy(selectFile, destFileName)
+            File.Copy(selectFile, destFileName, True)
         Catch ex As Exception
             LogError("Restore of backup file failed. " & ex.Message)
             Return False
@@ -376,7 +376,10 @@ Public MustInherit Class classSubmission
             Dim oldTS = _Transmittal
             Try
                 _Transmittal = TS
-                SaveTransmittalToDB()
+                If Not SaveTransmittalToDB() Then
+                    _Transmittal = oldTS
+                    Return False
+                End If
             Catch ex As Exception
                 _Transmittal = oldTS
                 Return False

@@ -9,6 +9,7 @@ Public Class frmAdvancedOptions
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Me.DialogResult = DialogResult.OK
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub btnLoadDB_Click(sender As Object, e As EventArgs) Handles btnLoadDB.Click
@@ -18,6 +19,7 @@ Public Class frmAdvancedOptions
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Me.DialogResult = DialogResult.OK
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click

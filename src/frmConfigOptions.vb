@@ -39,9 +39,9 @@ Public Class frmConfigOptions
             My.Settings.autoTab = Me.chkAutotab.Checked
             My.Settings.isBranch = Me.chkBranch.Checked
             My.Settings.branchPrefix = Me.txtPrefix.Text
-            ' CInt throws on non-numeric text. The catch then returns False after the earlier
-            ' settings are already assigned in memory but before Save runs.
-            My.Settings.backRet = CInt(Me.txtBackupCopies.Text)
+            ' Save checks the retention only when a backup option is on; with NB a non-numeric
+            ' box keeps the saved retention.
+            If IsNumeric(Me.txtBackupCopies.Text) Then My.Settings.backRet = CInt(Me.txtBackupCopies.Text)
             ' Any state other than optAlways is stored as "ONCE".
             If Me.optAlways.Checked Then
                 My.Settings.backFreq = "ALWAYS"
@@ -236,12 +236,13 @@ Public Class frmConfigOptions
             End If
         End If
 
-        ' Branch messages and prefix checks run only when the branch state actually changes.
-        If branchChange Then
+        ' Branch messages run only when the branch state actually changes; the prefix checks run
+        ' whenever the branch site is on.
+        If branchChange Or Me.chkBranch.Checked Then
             Dim msg As String
             If Me.chkBranch.Checked Then
                 msg = "You are modifying ALL submissions from a home office to a branch site." & System.Environment.NewLine & "A four character branch site prefix will be assigned to each loan record" & System.Environment.NewLine & "for ALL submissions in the " & sv & " software." & System.Environment.NewLine & System.Environment.NewLine & "Assigning the branch prefix will reduce the length of the loan number to" & System.Environment.NewLine & "21 characters.  Loan numbers with greater than 21 characters will be" & System.Environment.NewLine & "truncated during export to accomodate the branch site prefix."
-                MessageBox.Show(msg, "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If branchChange Then MessageBox.Show(msg, "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' The empty case is tested first so the user sees "required" rather than the
                 ' length message.
                 If Me.txtPrefix.TextLength = 0 Then
@@ -256,7 +257,7 @@ Public Class frmConfigOptions
                 End If
                 ' MaxLength is 4, so any length below 4 is the only way the prefix can be the
                 ' wrong length.
-                If Me.txtPrefix.TextLength < 4 Then
+                If Me.txtPrefix.TextLength < 4 Or Me.txtPrefix.Text.Contains(" ") Then
                     Me.TabPage.SelectedIndex = 0
                     Me.txtPrefix.BackColor = Color.Maroon
                     MessageBox.Show("Branch Prefix must be four characters long and cannot contain blanks.", "W A R N I N G", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -285,8 +286,8 @@ Public Class frmConfigOptions
                 Exit Sub
             End If
         End If
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         If saveConfig() Then
+            Me.DialogResult = Windows.Forms.DialogResult.OK
             UpdateVariables()
             MessageBox.Show("Configuration successfully saved.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()

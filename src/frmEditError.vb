@@ -57,10 +57,10 @@ Public Class frmEditError
         rptOnlineError.Document.Name = "Online Error Report"
         rptOnlineError.Document.Printer.PrinterName = ""
         rptOnlineError.Run()
-        GrapeCity.ActiveReports.PrintExtension.Print(rptOnlineError.Document, True, True)
+        Dim printed As Boolean = GrapeCity.ActiveReports.PrintExtension.Print(rptOnlineError.Document, True, True)
 
-        Cursor.Current = Cursors.WaitCursor
-        MessageBox.Show("Online Error Report printed successfully.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Cursor.Current = Cursors.Default
+        If printed Then MessageBox.Show("Online Error Report printed successfully.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Sub
 

@@ -35,16 +35,16 @@ Public Class frmEncryptInProc
         If sFilePath.Length = 0 Then Exit Sub
         ' set to 0
         pbStatus.Value = 0
-        ' Replaces the last extension, e.g. "lar.txt" becomes "lar.enc"; a path with no dot makes
-        ' Substring throw, outside the Try.
-        sNewFileName = sFilePath.Substring(0, sFilePath.LastIndexOf(".")) & ".enc"
+        ' Replaces the last extension, e.g. "lar.txt" becomes "lar.enc"; a name with none gets
+        ' ".enc" added.
+        sNewFileName = Path.ChangeExtension(sFilePath, ".enc")
 
         Try
             Dim fs As New FileStream(sFilePath, FileMode.Open, FileAccess.Read)
             Dim st As StreamReader
 
             st = New StreamReader(fs)
-            Dim iLen As Integer = CInt(fs.Length)
+            Dim iLen As Long = fs.Length
             fs.Close()
             ' "/" yields a Double that rounds on assignment, e.g. 10,500 bytes over 1,000-byte
             ' chunks is 10.5, stored as 10.
@@ -59,8 +59,11 @@ Public Class frmEncryptInProc
     End Sub
     Private Sub bw1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw1.RunWorkerCompleted
 
-        ' iExType 1 skips the completion dialog; otherwise this form closes only after it.
-        If iExType <> 1 Then
+        ' iExType 1 skips the completion dialog; otherwise this form closes only after it. A
+        ' failed encryption, logged by classEncryptor, shows that instead.
+        If e.Error IsNot Nothing OrElse Not e.Result Then
+            MessageBox.Show("The encryption failed; see encrerror.log.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf iExType <> 1 Then
             frmComp.setsNewFileName = sNewFileName
             frmComp.DES = _DES
             frmComp.ShowDialog()
@@ -72,7 +75,7 @@ Public Class frmEncryptInProc
     Private Sub bw1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bw1.DoWork
 
         Dim sender1 As BackgroundWorker = CType(sender, BackgroundWorker)
-        classEncryptor.Encrypt(sFilePath, sNewFileName, sender1)
+        e.Result = classEncryptor.Encrypt(sFilePath, sNewFileName, sender1)
 
     End Sub
     ''' <summary>

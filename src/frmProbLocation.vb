@@ -65,17 +65,18 @@ Public Class frmProbLocation
                     End If
 
                 Case classCensusData.locationType.County
-                    If State.Length > 0 Then
+                    ' State "00" (NA) is no state filter, as in the MSA list.
+                    If State.Length > 0 And State <> "00" Then
                         lblSelectedLoc.Text = "Counties in State '" & State & "'"
                     Else
-                        If State.Length = 0 And Not MSA = "" Then
+                        If Not MSA = "" Then
                             lblSelectedLoc.Text = "Counties in MSA/MD '" & MSA & "'"
                         Else
                             lblSelectedLoc.Text = "All States"
                         End If
                     End If
                     Me.Text = "County Code Choice List"
-                    If State.Length > 0 And MSA.Length > 0 And MSA <> "00000" Then
+                    If State.Length > 0 And State <> "00" And MSA.Length > 0 And MSA <> "00000" Then
                         lblSelectedLoc.Text = lblSelectedLoc.Text & " and MSA/MD '" & MSA & "'"
                         _location = census.GetCountiesByStateMSA(State, MSA)
                         ' If the state has no counties in that MSA/MD, all of the state's counties
@@ -84,7 +85,7 @@ Public Class frmProbLocation
                             lblSelectedLoc.Text = "Counties in State '" & State & "'"
                             _location = census.GetCountiesByState(State)
                         End If
-                    ElseIf State.Length = 0 And MSA.Length > 0 And MSA <> "00000" Then
+                    ElseIf (State.Length = 0 Or State = "00") And MSA.Length > 0 And MSA <> "00000" Then
                         _location = census.GetCountiesByMSA(MSA)
                     Else
                         _location = census.GetCountiesByState(State)

@@ -18,7 +18,7 @@ Public Class frmSort
     End Sub
 
     Protected Overridable Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-    Handles btnCancel.Click, btnCancel.Click
+    Handles btnCancel.Click
 
     End Sub
 

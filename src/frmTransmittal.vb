@@ -62,13 +62,13 @@ Public Class frmTransmittal
                         e.Handled = True
                     End If
                 Else
-                    If textLength.Length > sender.MaxLength Then
+                    If textLength.Length >= sender.MaxLength Then
                         Beep()
                     End If
                     FormChanged = True
                 End If
             Case "0"c To "9"c
-                If textLength.Length > sender.MaxLength Then
+                If textLength.Length >= sender.MaxLength Then
                     Beep()
                 End If
                 FormChanged = True
@@ -314,10 +314,16 @@ Public Class frmTransmittal
             ' Edit_Click refreshes tempTS from the screen, and the edit-list tests below read that
             ' result.
             Edit_Click(sender, e)
-            If Not editComplete Then Exit Sub
+            If Not editComplete Then
+                saveAborted = True
+                Exit Sub
+            End If
             If tempTS.validityEdits.Length = 0 And _
                tempTS.syntaxEdits.Length = 0 And _
                tempTS.localEdits.Length = 0 Then
+                ' TS goes back to priorTS when the user stops the save, so Undo and Close act on
+                ' what was last saved.
+                Dim priorTS As classTransmittal = TS
                 TS = tempTS
 
                 ' RID, agency code and year together form the submission key. Changing any of them
@@ -338,9 +344,9 @@ Public Class frmTransmittal
                                                 & "Are you sure you want to save this Transmittal Sheet?", "W A R N I N G", _
                                                     MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
                         If keyResponse = DialogResult.No Then
+                            TS = priorTS
+                            saveAborted = True
                             Exit Sub
-                        ElseIf Not oldTS.year = TS.year Then
-                            submission.SetAllLoansToIncomplete()
                         End If
                     End If
                 End If
@@ -384,11 +390,15 @@ Public Class frmTransmittal
                         End If
                     ElseIf mode = UserMode.Update Then
                         If submission.UpdateTransmittal(TS) = False Then
+                            TS = priorTS
                             FormSaved = False
                             MessageBox.Show("This Transmittal Sheet cannot be saved, either a duplicate submission " _
                                 + "already exists or a database error has occurred.", "W A R N I N G", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         Else
+                            ' A new activity year sends the loans, now under the new key, back
+                            ' through the edits.
+                            If Not priorTS.year = TS.year Then submission.SetAllLoansToIncomplete()
                             FormSaved = True
                             subChanged = True
                         End If
@@ -402,6 +412,7 @@ Public Class frmTransmittal
                     lblStatus.Text = "Complete"
                     Me.Close()
                 Else
+                    TS = priorTS
                     saveAborted = True
                 End If
             Else
@@ -426,6 +437,7 @@ Public Class frmTransmittal
         editComplete = True
         If Not submission.EditTS(tempTS) Then
             MessageBox.Show("Edit check encountered a problem.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            editComplete = False
             Exit Sub
         Else
             ' A Complete status can still carry quality edits, which are shown for information
@@ -544,6 +556,7 @@ Public Class frmTransmittal
         ddlAgencyCode.DataSource = dt
         ddlAgencyCode.DisplayMember = "Display"
         ddlAgencyCode.ValueMember = "Id"
+        ddlAgencyCode.SelectedIndex = -1
 
         If mode = UserMode.Update Then
             TS = submission.Transmittal

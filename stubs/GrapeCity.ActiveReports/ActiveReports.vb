@@ -59,9 +59,11 @@ Namespace GrapeCity.ActiveReports
     End Class
 
     Public Module PrintExtension
-        Public Sub Print(document As Document.SectionDocument, Optional showPrintDialog As Boolean = True, Optional showProgress As Boolean = True)
+        ''' <summary>False when the user cancels the print dialog; the stand-in shows none, so it prints.</summary>
+        Public Function Print(document As Document.SectionDocument, Optional showPrintDialog As Boolean = True, Optional showProgress As Boolean = True) As Boolean
             document.Print()
-        End Sub
+            Return True
+        End Function
     End Module
 
 End Namespace

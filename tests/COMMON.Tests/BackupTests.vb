@@ -63,13 +63,16 @@ Public Class BackupTests
     End Sub
 
     <Fact>
-    Public Sub RestoreBackupFile_BringsTheBackedUpSubmissionBack()
+    Public Sub RestoreBackupFile_BringsTheBackedUpSubmissionBack_ButKeepsItWhenTheBackupCannotBeRead()
         Backup(True)
         Dim TS As classTransmittal = classDESApp.submission.Transmittal
         TS.institutionName = "Changed Bank"
         classDESApp.submission.UpdateTransmittal(TS)
         Assert.Equal({Name & "-1.mbk"}, classDESApp.GetBackupFileList())
         Assert.True(classSubmission.RestoreBackupFile(Path.Combine("Autoback", Name & "-1.mbk")))
+        Assert.Equal("First Bank", classSubmission.GetInstitutionFromFile("data/" & Name & ".sdf"))
+        ' A backup that cannot be read leaves the submission as it is.
+        Assert.False(classSubmission.RestoreBackupFile(Path.Combine("Autoback", Name & "-2.mbk")))
         Assert.Equal("First Bank", classSubmission.GetInstitutionFromFile("data/" & Name & ".sdf"))
     End Sub
 End Class

@@ -46,6 +46,7 @@ Public Class CensusTests
     <Fact>
     Public Sub WithoutTheCensusFile_NamesAndListsAreEmpty()
         File.Delete("census/census16.sdf")
+        Assert.False(classCensusData.TestAccess())
         Assert.Equal("", classCensusData.GetStateName("01"))
         Assert.Empty(census.GetAllStates())
     End Sub
@@ -74,6 +75,8 @@ Public Class CensusTests
         Assert.Equal("Counties in State '02' and MSA/MD '10100'", label)
         Assert.Equal({"009  NA     FIR COUNTY"}, Choose(classCensusData.locationType.County, "03", "10100", label))
         Assert.Equal("Counties in State '03'", label)
+        Assert.Equal({"001  01  ALDER COUNTY,  NORTHLAND", "003  01  BIRCH COUNTY,  NORTHLAND", "007  02  ELM COUNTY,  SOUTHLAND"}, Choose(classCensusData.locationType.County, "NA", "10100", label))
+        Assert.Equal("Counties in MSA/MD '10100'", label)
         Assert.Null(Choose(classCensusData.locationType.MSA, "99", "", label))
     End Sub
 End Class

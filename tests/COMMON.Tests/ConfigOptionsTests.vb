@@ -31,6 +31,55 @@ Public Class ConfigOptionsTests
     End Sub
 
     <Fact>
+    Public Sub Save_WithoutBackups_NeedsNoRetention()
+        Dim form As New frmConfigOptions With {.Text = "HMDA Configuration Options"}
+        WhileShown(form, Nothing,
+            Sub()
+                Click(form, "optNoBackup")
+                Find(form, "txtBackupCopies").Text = ""
+                Answer(Sub() Click(form, "btnSave"), {})
+            End Sub)
+        Assert.Equal({"M E S S A G E: Configuration successfully saved."}, Shown)
+        Assert.Equal("NB", SavedSettings()("autoBack"))
+    End Sub
+
+    ''' <summary>A calling program's options dialog whose settings cannot be stored.</summary>
+    Private Class UnsavableOptions
+        Inherits frmConfigOptions
+        Protected Overrides Function saveConfig() As Boolean
+            Return False
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Save_ThatStoresNothing_LeavesTheDialogOpen()
+        Dim form As New UnsavableOptions With {.Text = "HMDA Configuration Options"}
+        Dim result As DialogResult
+        WhileShown(form, Nothing,
+            Sub()
+                Answer(Sub() Click(form, "btnSave"), {})
+                result = form.DialogResult
+                Click(form, "btnCancel")
+            End Sub)
+        Assert.Equal(DialogResult.None, result)
+    End Sub
+
+    <Fact>
+    Public Sub Save_RefusesAClearedPrefix_WhenTheBranchSiteWasAlreadyOn()
+        Dim settings As Object = GetType(classDESApp).Assembly.GetType("COMMON.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings("isBranch") = True
+        settings("branchPrefix") = "AB12"
+        Try
+            Dim form As frmConfigOptions = OpenOptions()
+            Find(form, "txtPrefix").Text = ""
+            Answer(Sub() Click(form, "btnSave"), {})
+            Assert.Equal({"W A R N I N G: Branch Prefix is required when Branch Site option is selected."}, Shown)
+        Finally
+            settings.Reload()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Save_RefusesAMissingOrShortBranchPrefix_AndARetentionOutsideOneToNine()
         Dim wasBranch As Boolean = SavedSettings()("isBranch")
         Dim form As frmConfigOptions = OpenOptions()

@@ -50,12 +50,12 @@ Public Class SubmissionRouteTests
     End Sub
 
     <Fact>
-    Public Sub EncryptInProc_RunsTheRefusedEncryption_ThenShowsTheCompletionDialog()
+    Public Sub EncryptInProc_RunsTheRefusedEncryptionOfAFileWithoutExtension_AndShowsTheFailure()
         NewSubmission("0000012345", "2", "2016")
-        File.WriteAllText("lar.txt", "loan data")
-        Dim form As New frmEncryptInProc With {.SetsFilePath = Path.Combine(Folder, "lar.txt"), .DES = "HMDA"}
+        File.WriteAllText("lar", "loan data")
+        Dim form As New frmEncryptInProc With {.SetsFilePath = Path.Combine(Folder, "lar"), .DES = "HMDA"}
         Answer(Sub() form.ShowDialog(), {}, "frmEncryptionComplete")
-        Assert.Equal({"HMDA Encryption Complete"}.Length, Shown.Count)
+        Assert.Equal({"E R R O R: The encryption failed; see encrerror.log."}, Shown)
         Assert.Contains("Unauthorized use of Encryption Utility.", File.ReadAllText("encrerror.log"))
         Assert.False(File.Exists("lar.enc"))
     End Sub

@@ -38,6 +38,23 @@ Public Class SubmissionTests
     End Sub
 
     <Fact>
+    Public Sub UpdateTransmittal_ReportsARefusedSave_AndKeepsTheStoredSubmission()
+        NewSubmission("0000012345", "2", "2016")
+        Dim s As New RefusingSubmission
+        s.Load("0000012345-2-2016")
+        Dim TS As classTransmittal = s.Transmittal
+        TS.institutionName = "Second Bank"
+        Assert.False(s.UpdateTransmittal(TS))
+        Assert.Equal("First Bank", s.Transmittal.institutionName)
+        TS = s.Transmittal
+        TS.RID = "0000054321"
+        Assert.False(s.UpdateTransmittal(TS))
+        Assert.Equal("0000012345", s.Transmittal.RID)
+        Assert.True(File.Exists("data/0000012345-2-2016.sdf"))
+        Assert.False(File.Exists("data/0000054321-2-2016.sdf"))
+    End Sub
+
+    <Fact>
     Public Sub SubmissionList_HoldsStoredSubmissions_AndAMissingFileHasNoInstitution()
         NewSubmission("0000012345", "2", "2016")
         Assert.Equal({"0000012345-2-2016", "template"}, classDESApp.GetSubmissionList().OrderBy(Function(n) n))
@@ -97,6 +114,42 @@ Public Class SubmissionTests
         Assert.False(File.Exists("data/0000012345-2-2016.sdf"))
     End Sub
 
+    ''' <summary>A caller's submission whose edit check fails.</summary>
+    Private Class FailingEditSubmission
+        Inherits ExampleSubmission
+        Public Overrides Function EditTS(TS As classTransmittal) As Boolean
+            Return False
+        End Function
+    End Class
+
+    Private Shared Function OpenAddSheet(submission As classSubmission) As frmTransmittal
+        classDESApp.submission = submission
+        classDESApp.mode = classDESApp.UserMode.Add
+        Dim sheet As frmTransmittal = OpenSheet(New Form)
+        Find(sheet, "txtRID").Text = "0000012345"
+        Find(sheet, "ddlAgencyCode").SelectedValue = "2"
+        Find(sheet, "txtYear").Text = "2016"
+        Return sheet
+    End Function
+
+    <Fact>
+    Public Sub TransmittalSheet_Add_AFailedEditCheckStoresNothing()
+        Dim sheet As frmTransmittal = OpenAddSheet(New FailingEditSubmission)
+        Answer(Sub() Click(sheet, "tbsiSave"), {})
+        Assert.Equal({"E R R O R: Edit check encountered a problem."}, Shown)
+        Assert.False(File.Exists("data/0000012345-2-2016.sdf"))
+    End Sub
+
+    <Fact>
+    Public Sub TransmittalSheet_Add_CancellingTheVerificationLeavesAnExistingSubmissionAlone()
+        NewSubmission("0000012345", "2", "2016")
+        Dim sheet As frmTransmittal = OpenAddSheet(New ExampleSubmission)
+        Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK, DialogResult.Cancel}, "frmEditError")
+        Answer(Sub() Click(sheet, "tbsiClose"), {DialogResult.Yes, DialogResult.Yes})
+        Assert.False(sheet.Visible)
+        Assert.Equal("First Bank", classSubmission.GetInstitutionFromFile("data/0000012345-2-2016.sdf"))
+    End Sub
+
     <Fact>
     Public Sub TransmittalSheet_Update_AYearChangeRenamesTheSubmission_AndSetsLoansIncomplete()
         NewSubmission("0000012345", "2", "2016")
@@ -105,6 +158,12 @@ Public Class SubmissionTests
         Dim main As New Form
         Dim sheet As frmTransmittal = OpenSheet(main)
         Assert.Equal("First Bank", Find(sheet, "txtInstName").Text)
+        Find(sheet, "txtYear").Text = "2017"
+        ' Cancelling the last confirmation changes no loan, and Undo shows the stored year again.
+        Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK, DialogResult.Yes, DialogResult.Cancel}, "frmEditError")
+        Assert.Equal(2L, Sql("data/0000012345-2-2016.sdf", "SELECT Status FROM Loan"))
+        Click(sheet, "tbsiUndo")
+        Assert.Equal("2016", Find(sheet, "txtYear").Text)
         Find(sheet, "txtYear").Text = "2017"
         Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK, DialogResult.Yes, DialogResult.OK}, "frmEditError")
         Assert.True(File.Exists("data/0000012345-2-2017.sdf"))
