@@ -232,8 +232,8 @@ Public Class classCensusData
             cns.Close()
         End Try
         ' This runs after Finally, so the connection is already closed. The string result is
-        ' compared with each case value as text, so no row (Nothing) matches none of them. Codes
-        ' other than 0 to 4 and 9 give an empty label.
+        ' compared with each case value as text, so no row (Nothing) matches no case. Codes other
+        ' than 0 to 4 and 9 give an empty label.
         Select Case censusdata
             Case 0
                 tractname = "Income Not Available"
