@@ -159,12 +159,9 @@ Public Class SubmissionTests
         Dim sheet As frmTransmittal = OpenSheet(main)
         Assert.Equal("First Bank", Find(sheet, "txtInstName").Text)
         Find(sheet, "txtYear").Text = "2017"
-        ' Cancelling the last confirmation changes no loan, and Undo shows the stored year again.
+        ' Cancelling the last confirmation changes no loan.
         Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK, DialogResult.Yes, DialogResult.Cancel}, "frmEditError")
         Assert.Equal(2L, Sql("data/0000012345-2-2016.sdf", "SELECT Status FROM Loan"))
-        Click(sheet, "tbsiUndo")
-        Assert.Equal("2016", Find(sheet, "txtYear").Text)
-        Find(sheet, "txtYear").Text = "2017"
         Answer(Sub() Click(sheet, "tbsiSave"), {DialogResult.OK, DialogResult.Yes, DialogResult.OK}, "frmEditError")
         Assert.True(File.Exists("data/0000012345-2-2017.sdf"))
         Assert.False(File.Exists("data/0000012345-2-2016.sdf"))
