@@ -37,7 +37,7 @@ Public Class classLoan
         Clone = DirectCast(Me.MemberwiseClone, classLoan)
     End Function
 
-    Private Function Clone1() As Object Implements ICloneable.Clone
+    Private Function ICloneable_Clone() As Object Implements ICloneable.Clone
         Return Clone()
     End Function
 

@@ -12,10 +12,10 @@ Public Class frmAutobackWorking
     End Sub
     Private Sub frmAutobackWorking_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If (classDESApp.strAutoBack = "WP") Then
-            Dim hope As MsgBoxResult
-            hope = MsgBox("Auto backup is ready to backup the current submission." + Environment.NewLine + _
+            Dim answer As MsgBoxResult
+            answer = MsgBox("Auto backup is ready to backup the current submission." + Environment.NewLine + _
                               "Click OK to perform the backup.  Click Cancel to end the backup.", MsgBoxStyle.OkCancel, "W A R N I N G")
-            If (hope <> MsgBoxResult.Ok) Then
+            If (answer <> MsgBoxResult.Ok) Then
                 ' Mono still raises Shown after a Close in Load, so Shown checks this result.
                 Me.DialogResult = DialogResult.Cancel
                 Me.Close()

@@ -23,7 +23,7 @@ Public Class frmConfigOptions
     ''' Product label taken from the caption: "HMDA", "CRA" or empty. It is spliced into warning
     ''' text and picks the help file.
     ''' </summary>
-    Private sv As String
+    Private productLabel As String
 #Region "Save Config Options"
     ''' <summary>
     ''' Copies control state into My.Settings and persists it. Returns False on any exception. The
@@ -148,7 +148,7 @@ Public Class frmConfigOptions
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         If frmChanged Or ImExDirChanged Or ABDirChanged Then
             Dim msgAns As DialogResult
-            msgAns = MessageBox.Show("The " & sv & " configuration has been modified, but has not been saved.  Click" & System.Environment.NewLine & "OK to save or Cancel to exit without saving.", "W A R N I N G", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
+            msgAns = MessageBox.Show("The " & productLabel & " configuration has been modified, but has not been saved.  Click" & System.Environment.NewLine & "OK to save or Cancel to exit without saving.", "W A R N I N G", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
             ' OK goes through the full Save handler, so all of its checks still apply.
             If msgAns = Windows.Forms.DialogResult.OK Then
                 btnSave_Click(sender, e)
@@ -167,7 +167,7 @@ Public Class frmConfigOptions
         ' Directory confirmations come first. Each path that accepts a change clears its flag and
         ' calls this handler again, so the checks below run only once both flags are False.
         If ImExDirChanged Or ABDirChanged Then
-            msgAns = MessageBox.Show("You have changed the " & sv & " system directories.  This may cause the" & System.Environment.NewLine & "system to operate incorrectly or you may not be able to access your" & System.Environment.NewLine & "existing " & sv & " data.  Are you sure you want to make these changes?", "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
+            msgAns = MessageBox.Show("You have changed the " & productLabel & " system directories.  This may cause the" & System.Environment.NewLine & "system to operate incorrectly or you may not be able to access your" & System.Environment.NewLine & "existing " & productLabel & " data.  Are you sure you want to make these changes?", "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
             If msgAns = Windows.Forms.DialogResult.Yes Then
                 If ImExDirChanged Then
                     ' A typed path may lack the trailing separator that browsing adds, so it is
@@ -241,7 +241,7 @@ Public Class frmConfigOptions
         If branchChange Or Me.chkBranch.Checked Then
             Dim msg As String
             If Me.chkBranch.Checked Then
-                msg = "You are modifying ALL submissions from a home office to a branch site." & System.Environment.NewLine & "A four character branch site prefix will be assigned to each loan record" & System.Environment.NewLine & "for ALL submissions in the " & sv & " software." & System.Environment.NewLine & System.Environment.NewLine & "Assigning the branch prefix will reduce the length of the loan number to" & System.Environment.NewLine & "21 characters.  Loan numbers with greater than 21 characters will be" & System.Environment.NewLine & "truncated during export to accomodate the branch site prefix."
+                msg = "You are modifying ALL submissions from a home office to a branch site." & System.Environment.NewLine & "A four character branch site prefix will be assigned to each loan record" & System.Environment.NewLine & "for ALL submissions in the " & productLabel & " software." & System.Environment.NewLine & System.Environment.NewLine & "Assigning the branch prefix will reduce the length of the loan number to" & System.Environment.NewLine & "21 characters.  Loan numbers with greater than 21 characters will be" & System.Environment.NewLine & "truncated during export to accomodate the branch site prefix."
                 If branchChange Then MessageBox.Show(msg, "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' The empty case is tested first so the user sees "required" rather than the
                 ' length message.
@@ -266,7 +266,7 @@ Public Class frmConfigOptions
                     Exit Sub
                 End If
             Else
-                msg = "You are modifying ALL submissions from a branch site to a home office." & System.Environment.NewLine & "The branch site prefix will be removed from each loan record for ALL" & System.Environment.NewLine & "submissions in the " & sv & " software."
+                msg = "You are modifying ALL submissions from a branch site to a home office." & System.Environment.NewLine & "The branch site prefix will be removed from each loan record for ALL" & System.Environment.NewLine & "submissions in the " & productLabel & " software."
                 MessageBox.Show(msg, "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If
@@ -390,9 +390,9 @@ Public Class frmConfigOptions
     Private Sub frmConfigOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The first four caption characters, trimmed. "CRA Options" gives "CRA". The caption must
         ' have at least four characters or Substring throws.
-        sv = Me.Text.Substring(0, 4).Trim()
-        If sv <> "HMDA" And sv <> "CRA" Then
-            sv = ""
+        productLabel = Me.Text.Substring(0, 4).Trim()
+        If productLabel <> "HMDA" And productLabel <> "CRA" Then
+            productLabel = ""
         End If
 
         Me.chkSaveIncomplete.Checked = My.Settings.saveIncomplete
@@ -457,14 +457,14 @@ Public Class frmConfigOptions
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         ' The label is recomputed from the caption. Any caption other than HMDA or CRA opens no
         ' help.
-        sv = Me.Text.Substring(0, 4).Trim()
-        If sv <> "HMDA" And sv <> "CRA" Then
-            sv = ""
+        productLabel = Me.Text.Substring(0, 4).Trim()
+        If productLabel <> "HMDA" And productLabel <> "CRA" Then
+            productLabel = ""
         End If
 
-        If sv = "HMDA" Then
+        If productLabel = "HMDA" Then
             Help.ShowHelp(Me, Application.StartupPath & "\HMDADES.chm", HelpNavigator.Topic, "hmdades\HMDA_Configuration_Options.htm")
-        ElseIf sv = "CRA" Then
+        ElseIf productLabel = "CRA" Then
             Help.ShowHelp(Me, Application.StartupPath & "\CRADES.chm", HelpNavigator.Topic, "crades\CRA_Configuration_Options_General.htm")
         End If
     End Sub

@@ -81,7 +81,7 @@ Public Class frmEncryptInProc
     ''' <summary>
     ''' Each report advances one Step, ignoring the reported percentage.
     ''' </summary>
-    Private Sub BackgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bw1.ProgressChanged
+    Private Sub bw1_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bw1.ProgressChanged
         pbStatus.PerformStep()
     End Sub
 

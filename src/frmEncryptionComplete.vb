@@ -47,7 +47,7 @@ Public Class frmEncryptionComplete
     ''' Show is called. The text is read from classDESApp.submission.Transmittal at the moment the
     ''' form is shown.
     ''' </summary>
-    Private Sub frmComplete_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub frmEncryptionComplete_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         With classDESApp.submission.Transmittal
             ' Any DES value other than "HMDA" or "CRA" leaves the address empty. That value also
             ' gets the CRA wording in step 2, and no file name pattern in step 6.

@@ -21,9 +21,7 @@ Public Class frmLoadDB
 
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim BrowseForSDF As New OpenFileDialog
-        ' This local shadows the form's DialogResult property, so assigning it does not close this
-        ' form.
-        Dim DialogResult As Windows.Forms.DialogResult = New System.Windows.Forms.DialogResult
+        Dim browseResult As DialogResult
 
         With BrowseForSDF
             .Title = "Select DES Database or Backup File"
@@ -36,19 +34,18 @@ Public Class frmLoadDB
             .InitialDirectory = classDESApp.strImExDir
         End With
 
-        DialogResult = BrowseForSDF.ShowDialog
+        browseResult = BrowseForSDF.ShowDialog
 
-        If DialogResult = Windows.Forms.DialogResult.Cancel Then
-        Else
-            lblSelectedLocation.Text = BrowseForSDF.FileName.ToString
-            sFilename = BrowseForSDF.FileName.ToString
+        If browseResult <> Windows.Forms.DialogResult.Cancel Then
+            lblSelectedLocation.Text = BrowseForSDF.FileName
+            sFilename = BrowseForSDF.FileName
             ' Begin starts disabled, so sFilename is always a picked file by the time Begin is
             ' clicked.
             btnBegin.Enabled = True
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 End Class

@@ -39,7 +39,7 @@ Public Class frmProbLocation
     ''' Abort.
     ''' </summary>
     Private Sub frmProbLocation_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim _location As New List(Of String)
+        Dim locations As New List(Of String)
 
         Try
             ' The list type is read from classCensusData, so set it before showing the dialog.
@@ -48,20 +48,20 @@ Public Class frmProbLocation
                     Me.Text = "MSA/MD Code Choice List"
                     If State.Length > 0 And State <> "00" Then
                         lblSelectedLoc.Text = "MSA/MDs in State '" & State & "'"
-                        _location = census.GetMSAByState(State)
+                        locations = census.GetMSAByState(State)
                     Else
                         lblSelectedLoc.Text = "All MSA/MDs"
-                        _location = census.GetAllMSAs()
+                        locations = census.GetAllMSAs()
                     End If
 
                 Case classCensusData.locationType.State
                     Me.Text = "State Code Choice List"
                     If MSA.Length > 0 And MSA <> "00000" Then
                         lblSelectedLoc.Text = "States in MSA/MD '" & MSA & "'"
-                        _location = census.GetStateByMSA(MSA)
+                        locations = census.GetStateByMSA(MSA)
                     Else
                         lblSelectedLoc.Text = "All States"
-                        _location = census.GetAllStates
+                        locations = census.GetAllStates
                     End If
 
                 Case classCensusData.locationType.County
@@ -78,23 +78,23 @@ Public Class frmProbLocation
                     Me.Text = "County Code Choice List"
                     If State.Length > 0 And State <> "00" And MSA.Length > 0 And MSA <> "00000" Then
                         lblSelectedLoc.Text = lblSelectedLoc.Text & " and MSA/MD '" & MSA & "'"
-                        _location = census.GetCountiesByStateMSA(State, MSA)
+                        locations = census.GetCountiesByStateMSA(State, MSA)
                         ' If the state has no counties in that MSA/MD, all of the state's counties
                         ' are shown and the label loses the MSA/MD part.
-                        If _location.Count = 0 Then
+                        If locations.Count = 0 Then
                             lblSelectedLoc.Text = "Counties in State '" & State & "'"
-                            _location = census.GetCountiesByState(State)
+                            locations = census.GetCountiesByState(State)
                         End If
                     ElseIf (State.Length = 0 Or State = "00") And MSA.Length > 0 And MSA <> "00000" Then
-                        _location = census.GetCountiesByMSA(MSA)
+                        locations = census.GetCountiesByMSA(MSA)
                     Else
-                        _location = census.GetCountiesByState(State)
+                        locations = census.GetCountiesByState(State)
                     End If
             End Select
 
-            If _location.Count > 0 Then
-                For i As Integer = 0 To _location.Count - 1
-                    lstLocation.Items.Add(_location.Item(i))
+            If locations.Count > 0 Then
+                For i As Integer = 0 To locations.Count - 1
+                    lstLocation.Items.Add(locations.Item(i))
                 Next
                 ' Preselecting the first item lets Select, the accept button, return a choice at
                 ' once.

@@ -44,10 +44,10 @@ Public Class frmTransmittal
     ''' form but never in the year.
     ''' </summary>
     Private Sub textNumberKeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtInstZipCode.KeyPress, txtYear.KeyPress
-        Dim textLength As String = sender.Text
+        Dim fieldText As String = sender.Text
         Select Case e.KeyChar.ToString
             Case CStr(Keys.Delete), Chr(Keys.Back)
-                If textLength.Length = 0 Then
+                If fieldText.Length = 0 Then
                     Beep()
                 Else
                     FormChanged = True
@@ -56,19 +56,19 @@ Public Class frmTransmittal
                 If sender.Name = "txtYear" Then
                     Beep()
                     e.Handled = True
-                ElseIf sender.name = "txtRID" Then
+                ElseIf sender.Name = "txtRID" Then
                     If sender.SelectionStart <> 2 Then
                         Beep()
                         e.Handled = True
                     End If
                 Else
-                    If textLength.Length >= sender.MaxLength Then
+                    If fieldText.Length >= sender.MaxLength Then
                         Beep()
                     End If
                     FormChanged = True
                 End If
             Case "0"c To "9"c
-                If textLength.Length >= sender.MaxLength Then
+                If fieldText.Length >= sender.MaxLength Then
                     Beep()
                 End If
                 FormChanged = True

@@ -36,7 +36,7 @@ Public Class frmWebServiceComplete
     ''' Runs on Shown rather than Load, so sResult and DES are read only once, when the form first
     ''' appears. msg is rebuilt from scratch each time.
     ''' </summary>
-    Private Sub frmComplete_Load(sender As Object, e As System.EventArgs) Handles MyBase.Shown
+    Private Sub frmWebServiceComplete_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
         msg = ""
         ' The transmittal and its text fields must already be filled in. Calling ToString on a
         ' field that is Nothing throws here, before any text is shown.
@@ -130,16 +130,15 @@ Public Class frmWebServiceComplete
     End Sub
 
     Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs) Handles btnPrint.Click
-        Dim xRepSet As rptInstructions
-        xRepSet = New rptInstructions
+        Dim rptPrint As New rptInstructions
 
         ' Only one page is generated, so any text that runs past it is not printed.
-        xRepSet.MaxPages = 1
-        xRepSet.Document.Name = "Transmission Success"
-        xRepSet.tbMessage.Value = msg
+        rptPrint.MaxPages = 1
+        rptPrint.Document.Name = "Transmission Success"
+        rptPrint.tbMessage.Value = msg
         ' Run must come first so the document has pages before it is sent to the printer.
-        xRepSet.Run()
-        GrapeCity.ActiveReports.PrintExtension.Print(xRepSet.Document)
+        rptPrint.Run()
+        GrapeCity.ActiveReports.PrintExtension.Print(rptPrint.Document)
     End Sub
 
     Private Sub btnSave_Click(sender As System.Object, e As System.EventArgs) Handles btnSave.Click
