@@ -19,7 +19,6 @@ Public Class classCensusData
         ' The path is relative to the current working directory, and only the first file found in
         ' the "census" folder is opened.
         Dim dbfilepath As String
-        Dim test As String = ""
         Dim cns As SqlCeConnection = Nothing
         Dim cd As SqlCeCommand
         Try
@@ -32,7 +31,7 @@ Public Class classCensusData
             cns.Open()
             ' Opening happens inside Try, so a missing, locked or corrupt file is logged and
             ' reported as False.
-            test = cd.ExecuteScalar()
+            cd.ExecuteScalar()
             Return True
         Catch ex As Exception
             classSubmission.LogError("TestAccess in classCensusData failed - " & ex.Message)

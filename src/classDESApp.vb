@@ -43,12 +43,10 @@ Public Class classDESApp
     Public Shared Function GetSubmissionList() As List(Of String)
         Dim lstSubmission As New List(Of String)
         Dim fileEntries As String()
-        Dim submission As String
         Dim FullPath As String
         Try
             fileEntries = Directory.GetFiles("data", "*.sdf")
             For Each FullPath In fileEntries
-                submission = Path.GetFileNameWithoutExtension(FullPath)
                 lstSubmission.Add(Path.GetFileNameWithoutExtension(FullPath))
             Next FullPath
         Catch err As Exception

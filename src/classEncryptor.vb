@@ -39,8 +39,8 @@ Public Class classEncryptor
         Dim encr As New RijndaelManaged
         ' A 256-bit block is Rijndael-only, not standard AES. Readers must use Rijndael with a
         ' 256-bit block and a 32-byte IV.
-        encr.BlockSize = CInt(256)
-        encr.KeySize = CInt(256)
+        encr.BlockSize = 256
+        encr.KeySize = 256
         encr.Padding = PaddingMode.ISO10126
         encr.Mode = CipherMode.CBC
         encr.GenerateKey()

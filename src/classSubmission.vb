@@ -44,7 +44,6 @@ Public MustInherit Class classSubmission
         Catch err As Exception
             LogError("CreateSubmissionFile failed. - " & err.Message)
             Return False
-        Finally
         End Try
         TS.status = saveStatus
         Return True
@@ -62,7 +61,7 @@ Public MustInherit Class classSubmission
         Dim newFileName As String = "data/" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf"
         ' Captured before _Transmittal changes, because Filename is computed from the current
         ' transmittal.
-        Dim oldFileName As String = CType(Filename, String)
+        Dim oldFileName As String = Filename
         Dim oldTransmittal = Transmittal
 
         If File.Exists(newFileName) Then
@@ -246,7 +245,6 @@ Public MustInherit Class classSubmission
 
         aryFiles = Directory.GetFiles(classDESApp.strAutobackDir)
         Dim fileDate As String = ""
-        Dim nBackupNum As Integer = 0
 
         ' First, find latest auto back file created today to be last remaining
         ' Second, delete all other auto backup files created today
@@ -292,7 +290,6 @@ Public MustInherit Class classSubmission
         Dim bfCreationTime As Date
         Dim tmSaveTime As Date = Date.Now
         Dim backFileToDelete As String = ""
-        Dim tdy As String = Date.Today
         Dim fileDate As String = ""
 
         Dim backupsToRemove As Integer = GetNumAutoBacks(selectFile)

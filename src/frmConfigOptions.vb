@@ -30,7 +30,6 @@ Public Class frmConfigOptions
     ''' text codes written here are the same ones Load reads back.
     ''' </summary>
     Protected Overridable Function saveConfig() As Boolean
-        Dim strErrorMsg As String
         Try
             My.Settings.editBeforeSave = Me.chkEditBeforeSave.Checked
             My.Settings.saveIncomplete = Me.chkSaveIncomplete.Checked
@@ -65,7 +64,6 @@ Public Class frmConfigOptions
             My.Settings.Save()
             Return True
         Catch ex As Exception
-            strErrorMsg = ex.Message
             Return False
         End Try
     End Function
@@ -103,7 +101,6 @@ Public Class frmConfigOptions
         fbd.ShowNewFolderButton = True
         fbd.RootFolder = Environment.SpecialFolder.Desktop
         fbd.SelectedPath = Me.txtImExDir.Text
-        pthAns = Nothing
         pthAns = fbd.ShowDialog
         ' Only Cancel leaves the text and the change flag untouched. Any other result is taken as
         ' a choice.
@@ -133,7 +130,6 @@ Public Class frmConfigOptions
             fbd.SelectedPath = Me.txtAutoBackDir.Text
         End If
 
-        pthAns = Nothing
         pthAns = fbd.ShowDialog
         If pthAns <> Windows.Forms.DialogResult.Cancel Then
             If fbd.SelectedPath.LastIndexOf(IO.Path.DirectorySeparatorChar) < fbd.SelectedPath.Length - 1 Then
@@ -309,9 +305,7 @@ Public Class frmConfigOptions
     End Sub
 
     Private Sub txtBackupCopies_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtBackupCopies.KeyPress
-        Dim l As Char = e.KeyChar
-        Dim m As String = l.ToString()
-        Select Case m
+        Select Case e.KeyChar.ToString()
             ' A "0" falls to Case Else and is swallowed with a beep, in line with the 1–9
             ' retention range.
             Case 1 To 9

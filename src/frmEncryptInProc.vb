@@ -9,7 +9,6 @@ Public Class frmEncryptInProc
     Private frmComp As New frmEncryptionComplete
     Private iExType As Integer = 0
     Private sFilePath As String = ""
-    Private sMarker As String = "x"
     Friend sNewFileName As String = ""
     Private _DES As String
     Public WriteOnly Property SetsFilePath() As String
@@ -41,9 +40,6 @@ Public Class frmEncryptInProc
 
         Try
             Dim fs As New FileStream(sFilePath, FileMode.Open, FileAccess.Read)
-            Dim st As StreamReader
-
-            st = New StreamReader(fs)
             Dim iLen As Long = fs.Length
             fs.Close()
             ' "/" yields a Double that rounds on assignment, e.g. 10,500 bytes over 1,000-byte
@@ -74,8 +70,7 @@ Public Class frmEncryptInProc
 
     Private Sub bw1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bw1.DoWork
 
-        Dim sender1 As BackgroundWorker = CType(sender, BackgroundWorker)
-        e.Result = classEncryptor.Encrypt(sFilePath, sNewFileName, sender1)
+        e.Result = classEncryptor.Encrypt(sFilePath, sNewFileName, CType(sender, BackgroundWorker))
 
     End Sub
     ''' <summary>

@@ -38,17 +38,13 @@ Public Class frmGenDB
     End Sub
 
     Private Sub btnBegin_Click(sender As Object, e As EventArgs) Handles btnBegin.Click
-        Dim res As Boolean
-
         ' The source path is relative to the working directory; for "alpha" with folder C:\out
         ' this gives "data/alpha.sdf" and "C:\out\alpha.sdf".
         sSourceSubmission = "data/" & cboSubmissions.SelectedItem.ToString & ".sdf"
         sTargetSubmission = sLocation & IO.Path.DirectorySeparatorChar & cboSubmissions.SelectedItem.ToString & ".sdf"
 
-        res = classAdvancedOptions.GenerateDB(sSourceSubmission, sTargetSubmission)
-
         ' On failure the dialog stays open.
-        If res = True Then
+        If classAdvancedOptions.GenerateDB(sSourceSubmission, sTargetSubmission) Then
             Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
 

@@ -1,4 +1,3 @@
-Imports GrapeCity.ActiveReports.Viewer.Win
 ''' <summary>
 ''' Lists stored submissions and deletes them. Open, Import and Add only close the dialog here.
 ''' </summary>

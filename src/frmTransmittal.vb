@@ -95,16 +95,14 @@ Public Class frmTransmittal
         FormChanged = True
     End Sub
     ''' <summary>
-    ''' Only letters, backspace and "." pass; the designer forces them to upper case. Comparing
-    ''' istrue with each test is the same as testing the condition directly.
+    ''' Only letters, backspace and "." pass; the designer forces them to upper case.
     ''' </summary>
     Private Sub txtInstState_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtInstState.KeyPress
-        Dim istrue As Boolean = True
-        If (istrue = Char.IsLetter(e.KeyChar)) Then
+        If Char.IsLetter(e.KeyChar) Then
             FormChanged = True
-        ElseIf (istrue = (e.KeyChar = Chr(Keys.Back))) Then
+        ElseIf e.KeyChar = Chr(Keys.Back) Then
             FormChanged = True
-        ElseIf (istrue = (e.KeyChar = "."c)) Then
+        ElseIf e.KeyChar = "."c Then
             FormChanged = True
         Else
             Beep()
@@ -114,7 +112,7 @@ Public Class frmTransmittal
     Private Sub txtRID_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRID.Leave
         ' The result is not used here; a failure is recorded in the validRID field inside
         ' CheckRID.
-        Dim validRID As Boolean = CheckRID()
+        CheckRID()
     End Sub
     Private Sub ddlAgencyCode_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlAgencyCode.TextChanged
         FormChanged = True
@@ -204,8 +202,8 @@ Public Class frmTransmittal
     End Sub
     Private Sub ddlAgencyCode_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ddlAgencyCode.KeyDown
         Select Case e.KeyValue
-            Case 8, 46
-                ddlAgencyCode.Text = "" 'sets delete button to be recognized by system 8 is backspace, 46 is delete
+            Case Keys.Back, Keys.Delete
+                ddlAgencyCode.Text = "" 'sets delete button to be recognized by system
                 ddlAgencyCode.SelectedIndex = -1
                 e.Handled = True
         End Select
@@ -264,13 +262,11 @@ Public Class frmTransmittal
     Protected Overrides Sub Close_Click(ByVal sender As Object, ByVal e As EventArgs)
         MyBase.Close_Click(sender, e)
         If FormChanged = True Then
-            If FormChanged = True Then
-                If MessageBox.Show("The current record has been modified, but not saved. Closing the Transmittal " _
-                                   & "screen will cause any unsaved changes to be lost. " & System.Environment.NewLine _
-                                   & "Are you sure you want to close the Transmittal screen?", _
-                                    "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) _
-                    = Windows.Forms.DialogResult.No Then Exit Sub
-            End If
+            If MessageBox.Show("The current record has been modified, but not saved. Closing the Transmittal " _
+                               & "screen will cause any unsaved changes to be lost. " & System.Environment.NewLine _
+                               & "Are you sure you want to close the Transmittal screen?", _
+                                "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) _
+                = Windows.Forms.DialogResult.No Then Exit Sub
         End If
         Select Case mode
             Case UserMode.Add
@@ -300,8 +296,7 @@ Public Class frmTransmittal
         MyBase.Save_Click(sender, e)
         saveAborted = False
         If FormChanged = True Then
-            Dim ridIsValid As Boolean = CheckRID()
-            If Not ridIsValid Then
+            If Not CheckRID() Then
                 saveAborted = True
                 Exit Sub
             End If

@@ -37,7 +37,6 @@ Public Class frmWebServiceComplete
     ''' appears. msg is rebuilt from scratch each time.
     ''' </summary>
     Private Sub frmWebServiceComplete_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
-        msg = ""
         ' The transmittal and its text fields must already be filled in. Calling ToString on a
         ' field that is Nothing throws here, before any text is shown.
         Dim coTrans As classTransmittal = classDESApp.submission.Transmittal
