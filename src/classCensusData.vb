@@ -323,7 +323,7 @@ Public Class classCensusData
             End If
             Return lstCounties
         Catch ex As Exception
-            classSubmission.LogError(" GetCountiesByState in classCensusData failed - " & ex.Message)
+            classSubmission.LogError(" GetCountiesByMSA in classCensusData failed - " & ex.Message)
             Return Nothing
         Finally
             If cns.State = ConnectionState.Open Then

@@ -75,7 +75,7 @@ Public Shared Function setRecsAsEx(ByVal sFileName As String, ByVal sTableName A
         classDESApp.submission.UpdateTransmittal(TS)
 
     Catch e As Exception
-        classSubmission.LogError("ErrorsExist - " & e.Message)
+        classSubmission.LogError("setRecsAsEx - " & e.Message)
         MessageBox.Show("A database error has occurred." & Environment.NewLine & "Please contact Technical Support for assistance." & _
          Environment.NewLine & Environment.NewLine & "Export will now Terminate.", "E R R O R", _
          MessageBoxButtons.OK, MessageBoxIcon.Error)
