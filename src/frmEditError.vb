@@ -27,7 +27,7 @@ Public Class frmEditError
         Next
 
         Dim rptOnlineError As New rptOnlineError
-        rptOnlineError.lblHeader.Text = My.Application.Info.ProductName.ToString & " " & rptOnlineError.lblHeader.Text
+        rptOnlineError.lblHeader.Text = My.Application.Info.ProductName & " " & rptOnlineError.lblHeader.Text
         ' TS is checked first, so the transmittal report wins when both TS and Loan are set.
         If Not (TS Is Nothing) Then
             rptOnlineError.lblRecordHeader.Text = "Transmittal Online Error Report"

@@ -122,7 +122,7 @@ Public Class frmProbLocation
     End Sub
 
     Private Sub lstLocation_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstLocation.DoubleClick
-        If lstLocation.SelectedItem Is Nothing = False Then
+        If lstLocation.SelectedItem IsNot Nothing Then
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
